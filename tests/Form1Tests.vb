@@ -51,7 +51,6 @@ Public Class Form1Tests
     <Fact>
     Public Sub UpdateFailuresShowInTheStatusLine()
         Dim form As New Form1()
-        NewCurrentDirectory()
         WebRequest.DefaultWebProxy = New WebProxy("http://127.0.0.1:" & FreePort())
         AssertFails(form, 11, "数据版本查询失败，请稍后重新打开升级工具再试...")
         Dim dog As String = ServeDataFolder("")
