@@ -74,11 +74,12 @@ Public Class Form1Tests
     ' Starts the data server stand-in on a new folder whose URL_CN_WY holds the given text,
     ' points the program at it and gives it a new current directory; returns the folder of URL_CN_WY.
     Private Shared Function ServeDataFolder(ByVal urlCnWy As String) As String
-        Dim www As String = NewCurrentDirectory()
-        Dim dog As String = Directory.CreateDirectory(Path.Combine(www, "www", "resources", "Dog")).FullName
+        Environment.CurrentDirectory = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
+        Dim www As String = Path.Combine(Environment.CurrentDirectory, "www")
+        Dim dog As String = Directory.CreateDirectory(Path.Combine(www, "resources", "Dog")).FullName
         File.WriteAllText(Path.Combine(dog, "URL_CN_WY"), urlCnWy)
         Dim port As Integer = FreePort()
-        Dim server As New Thread(Sub() DataServer.Main({port.ToString(), Path.Combine(www, "www")}))
+        Dim server As New Thread(Sub() DataServer.Main({port.ToString(), www}))
         server.IsBackground = True
         server.Start()
         Do
@@ -92,11 +93,6 @@ Public Class Form1Tests
         Loop
         WebRequest.DefaultWebProxy = New WebProxy("http://127.0.0.1:" & port)
         Return dog
-    End Function
-
-    Private Shared Function NewCurrentDirectory() As String
-        Environment.CurrentDirectory = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())).FullName
-        Return Environment.CurrentDirectory
     End Function
 
     Private Shared Function FreePort() As Integer
