@@ -40,7 +40,7 @@ Public Class Form1
         Try
             responseData = sr.ReadToEnd()
         Catch ex As Exception
-          
+            sr.Close()
             GetDataSta = 11
             Exit Sub
 
@@ -79,9 +79,10 @@ Public Class Form1
         Dim LOBFILE As String = Environment.CurrentDirectory + "//eData_.bin"
         Dim FileStreamLOB As FileStream
         Try
-            FileStreamLOB = File.Create(LOBFILE)
+            FileStreamLOB = File.Create(LOBFILE + ".tmp")
 
         Catch ex As Exception
+            SR_Data.Close()
             GetDataSta = 13
            
             Exit Sub
@@ -96,6 +97,8 @@ Public Class Form1
             Try
                 st = SR_Data.BaseStream.ReadByte()
             Catch ex As Exception
+                FileStreamLOB.Close()
+                SR_Data.Close()
                 GetDataSta = 14
                 
                 Exit Sub
@@ -110,6 +113,8 @@ Public Class Form1
                     Try
                         FileStreamLOB.Write(lobBytes, 0, 1024 * 100)
                     Catch ex As Exception
+                        FileStreamLOB.Close()
+                        SR_Data.Close()
                         GetDataSta = 14
                        
                         Exit Sub
@@ -127,6 +132,8 @@ Public Class Form1
                     Try
                         FileStreamLOB.Write(lobBytes, 0, bufferil)
                     Catch ex As Exception
+                        FileStreamLOB.Close()
+                        SR_Data.Close()
                         GetDataSta = 14
                       
                         Exit Sub
@@ -143,6 +150,14 @@ Public Class Form1
 
 
         FileStreamLOB.Close()
+        SR_Data.Close()
+        Try
+            File.Delete(LOBFILE)
+            File.Move(LOBFILE + ".tmp", LOBFILE)
+        Catch ex As Exception
+            GetDataSta = 13
+            Exit Sub
+        End Try
         GetDataSta = 4
     End Sub
     Private Sub Label1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Label1.Click

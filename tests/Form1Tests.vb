@@ -35,6 +35,7 @@ Public Class Form1Tests
     Public Sub CloseStopsTheRunningDownload()
         Dim dog As String = ServeDataFolder(PackageAddress)
         File.WriteAllBytes(Path.Combine(dog, "eData.bin"), New Byte(2000000) {})
+        File.WriteAllBytes("eData_.bin", New Byte() {1, 2, 3})
         Dim form As New Form1()
         form.Show()
         form.Button1.PerformClick()
@@ -46,6 +47,7 @@ Public Class Form1Tests
         Dim stoppedAt As Long = form.time
         Thread.Sleep(500)
         Assert.Equal(stoppedAt, form.time)
+        Assert.Equal(New Byte() {1, 2, 3}, File.ReadAllBytes("eData_.bin"))
     End Sub
 
     <Fact>
