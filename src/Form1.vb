@@ -3,7 +3,7 @@ Imports System.Threading
 Imports System.Net
 Public Class Form1
     Public Const bbb As String = "data"
-   Public ccc As String
+   Public ResourceFolder As String
    Public ProgressBarVal As Int64 = 0
    Public ProgressBarValStep As Int64 = 0
    Public GetDataSta As Int64 = 0
@@ -13,19 +13,19 @@ Public Class Form1
     Public DownData() As Byte
  Public time As Int64   
     Public Const eee As String = "testdog"
-    Public ddd As String
-   Public fff As String
+    Public SiteName As String
+   Public ProductFolder As String
    Private thr_lob As New Thread(AddressOf Lob_BackgroundProcess)
       
     Public Sub Lob_BackgroundProcess()
         Dim Status As Integer = 1
-        ccc = "resources"
+        ResourceFolder = "resources"
         ProgressBarValStep = 5
-        ddd = "demo"
-        fff = "Dog"
+        SiteName = "demo"
+        ProductFolder = "Dog"
 
 
-      Dim request As HttpWebRequest = WebRequest.Create("http://www." + ddd + "-data.example/" + ccc + "/" + fff + "/URL_CN_WY")
+      Dim request As HttpWebRequest = WebRequest.Create("http://www." + SiteName + "-data.example/" + ResourceFolder + "/" + ProductFolder + "/URL_CN_WY")
         Dim sr As StreamReader
 
         Try
