@@ -11,7 +11,7 @@ Public Class Form1
    Public responseData As String = ""
     Public Const aaa As String = "gps"
     Public DownData() As Byte
- Public time As Int64   
+ Public ReceivedBytes As Int64   
     Public Const eee As String = "testdog"
     Public SiteName As String
    Public ProductFolder As String
@@ -104,7 +104,7 @@ Public Class Form1
                 Exit Sub
 
             End Try
-            time = Cnt
+            ReceivedBytes = Cnt
             If st >= 0 Then
                 lobBytes(bufferil) = st
                 Cnt = Cnt + 1
@@ -170,7 +170,7 @@ Public Class Form1
         Label1.Text = "新数据下载中，请稍后..."
       
         responseData = "\0"
-        time = 0
+        ReceivedBytes = 0
         GetDataSta = 1
             Application.DoEvents()
         Button1.Enabled = False

@@ -39,14 +39,14 @@ Public Class Form1Tests
         Dim form As New Form1()
         form.Show()
         form.Button1.PerformClick()
-        Do Until form.time > 0 OrElse form.GetDataSta > 3
+        Do Until form.ReceivedBytes > 0 OrElse form.GetDataSta > 3
             Thread.Sleep(50)
         Loop
         form.Close()
         Thread.Sleep(200)
-        Dim stoppedAt As Long = form.time
+        Dim stoppedAt As Long = form.ReceivedBytes
         Thread.Sleep(500)
-        Assert.Equal(stoppedAt, form.time)
+        Assert.Equal(stoppedAt, form.ReceivedBytes)
         Assert.Equal(New Byte() {1, 2, 3}, File.ReadAllBytes("eData_.bin"))
     End Sub
 
