@@ -92,7 +92,7 @@ Public Class Form1
         Dim lobBytes(102400) As Byte
         Dim Cnt As Int64 = 0
         Dim st As Int16
-        Dim bufferil As Int64 = 0
+        Dim bufferCount As Int64 = 0
         Do
             Try
                 st = SR_Data.BaseStream.ReadByte()
@@ -106,10 +106,10 @@ Public Class Form1
             End Try
             ReceivedBytes = Cnt
             If st >= 0 Then
-                lobBytes(bufferil) = st
+                lobBytes(bufferCount) = st
                 Cnt = Cnt + 1
-                bufferil = bufferil + 1
-                If bufferil >= 1024 * 100 Then
+                bufferCount = bufferCount + 1
+                If bufferCount >= 1024 * 100 Then
                     Try
                         FileStreamLOB.Write(lobBytes, 0, 1024 * 100)
                     Catch ex As Exception
@@ -120,7 +120,7 @@ Public Class Form1
                         Exit Sub
 
                     End Try
-                    bufferil = 0
+                    bufferCount = 0
                     If Cnt <= 4800000 Then
                         ProgressBarValStep = 10 + Cnt * 90 / 4800000
                     End If
@@ -128,9 +128,9 @@ Public Class Form1
                 End If
               
             Else
-                If bufferil > 0 Then
+                If bufferCount > 0 Then
                     Try
-                        FileStreamLOB.Write(lobBytes, 0, bufferil)
+                        FileStreamLOB.Write(lobBytes, 0, bufferCount)
                     Catch ex As Exception
                         FileStreamLOB.Close()
                         SR_Data.Close()
@@ -139,7 +139,7 @@ Public Class Form1
                         Exit Sub
 
                     End Try
-                    bufferil = 0
+                    bufferCount = 0
                     If Cnt <= 4800000 Then
                         ProgressBarValStep = 10 + Cnt * 90 / 4800000
                     End If
