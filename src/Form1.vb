@@ -18,7 +18,6 @@ Public Class Form1
    Private thr_lob As New Thread(AddressOf Lob_BackgroundProcess)
       
     Public Sub Lob_BackgroundProcess()
-        Dim Status As Integer = 1
         ResourceFolder = "resources"
         ProgressBarValStep = 5
         SiteName = "demo"
